@@ -374,6 +374,7 @@ Public Class CFDx
                 lcomplemento.Add(DevuelveNodoDonatarias())
             End If
             If cDatosNotario.NumNotaria <> 0 Then
+                AgregaNodoNotariosPublicos()
                 lcomplemento.Add(DevuelveNodoNotarios())
             End If
             If Not cDivisas Is Nothing Then
@@ -386,6 +387,7 @@ Public Class CFDx
                 lcomplemento.Add(DevuelveNodoINE())
             End If
             If ImpuestosLocalesTrasladosList.Count <> 0 Or ImpuestosLocalesRetencionesList.Count <> 0 Then
+                AgregaImpuestosLocales(cImpLoc.version)
                 lcomplemento.Add(DevuelveNodoImpuestosLocales())
             End If
             If Not cPagos Is Nothing Then
@@ -2107,7 +2109,7 @@ Public Class CFDx
         With cDomicilioInmueble
             .Calle = Calle
             .Municipio = Municipio
-            .Estado = Estado
+            .Estado = [Enum].Parse(GetType(parcialesconstruccionInmuebleEstado), "Item" & Estado)
             .CodigoPostal = CodigoPostal
             .NoExterior = NoExterior
             .NoInterior = NoInterior
@@ -2237,7 +2239,7 @@ Public Class CFDx
         With cDatosNotario
             .NumNotaria = NumNotaria
             .CURP = CURP
-            .EntidadFederativa = EntidadFederativa
+            .EntidadFederativa = [Enum].Parse(GetType(t_EntidadFederativa), "Item" & EntidadFederativa)
             .Adscripcion = Adscripcion
         End With
     End Sub
@@ -2263,7 +2265,7 @@ Public Class CFDx
         .Localidad = Localidad,
         .Referencia = Referencia,
         .Municipio = Municipio,
-        .Estado = Estado,
+        .Estado = [Enum].Parse(GetType(t_EntidadFederativa), "Item" & Estado),
         .Pais = Pais,
         .CodigoPostal = CodigoPostal})
 
