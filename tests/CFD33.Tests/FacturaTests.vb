@@ -18,6 +18,7 @@ Public Class FacturaTests
         Assert.Equal("30001000000500003416", noCertificado)
         Assert.StartsWith("||3.3|A|1|2026-12-01T10:30:00|01|30001000000500003416|", cadena)
         Assert.Equal("", XDocument.Load(ruta).Root.@Sello)
+        File.Delete(ruta)
     End Sub
 
     <Fact>
@@ -90,6 +91,7 @@ Public Class FacturaTests
         Assert.Contains("LoadPkcs8EncryptedFile", errores)
         Assert.DoesNotContain(Key, errores)
         Assert.Equal("", XDocument.Load(ruta).Root.@Sello)
+        File.Delete(ruta)
     End Sub
 
 End Class
