@@ -144,7 +144,8 @@ Public Class CFDx
     ''' <summary>
     ''' Posts the sealed XML with the token in the x-auth-token header, then appends the response to
     ''' the first cfdi:Complemento in the file. Returns "" on success, the appending error text, or
-    ''' the HTTP status of a failed request. Exceptions other than WebException are not caught.
+    ''' the HTTP status of a failed request, or its message when no response came. Exceptions other
+    ''' than WebException are not caught.
     ''' </summary>
     Private Function TimbraDIVERZA(RutaXML As String, urlws As String, Token As String) As String
         Try
@@ -165,6 +166,7 @@ Public Class CFDx
 
         Catch eWebException As System.Net.WebException
             Dim httpResponse As System.Net.HttpWebResponse = CType(eWebException.Response, System.Net.HttpWebResponse)
+            If httpResponse Is Nothing Then Return eWebException.Message
             TimbraDIVERZA = String.Format("Codigo HTTP: {0} {1}", httpResponse.StatusCode, httpResponse.StatusDescription)
 
         End Try
@@ -850,7 +852,7 @@ Public Class CFDx
             Resultado = Resultado
         Else
             Dim sb As New StringBuilder
-            sb.Append("\n")
+            sb.Append(vbLf)
 
             For Each oError As XmlNode In oNode.SelectNodes("//Error")
                 sb.Append(oError.Attributes("codigo").Value & " - " & oError.Attributes("mensaje").Value & vbNewLine)
@@ -997,6 +999,7 @@ Public Class CFDx
         ' Validation happens as the reader advances, so the empty loop only drives it.
         Dim temp As String = IO.Path.GetTempFileName
         xml.Save(temp)
+        TotErrores.Clear()
         Using vReader As XmlReader = XmlReader.Create(temp, vSettings)
             Do While vReader.Read
             Loop

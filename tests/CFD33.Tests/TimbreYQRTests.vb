@@ -64,6 +64,10 @@ Public Class TimbreFiscalTests
             Assert.Equal("", cfd.AgregaNodoTimbreFiscal(CFDx.XmlStringToXmlNode(Timbre(uuid2, True)), ruta))
             Assert.Equal({uuid1, uuid2}, Timbres(ruta).Select(Function(e) e.Attribute("UUID").Value).ToArray)
 
+            ' The private stamping call gives the error text, not a crash, when no HTTP response comes.
+            Dim timbra = GetType(CFDx).GetMethod("TimbraDIVERZA", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Assert.NotEqual("", CStr(timbra.Invoke(cfd, {ruta, "http://localhost:1/", "token"})))
+
             Dim falta As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".xml")
             Assert.NotEqual("", cfd.AgregaNodoTimbreFiscalString(Timbre(uuid1, False), falta))
             Assert.NotEqual("", cfd.AgregaNodoTimbreFiscal(CFDx.XmlStringToXmlNode(Timbre(uuid2, True)), falta))
