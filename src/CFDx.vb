@@ -1051,7 +1051,6 @@ Public Class CFDx
         Return Cadena
     End Function
     Public Function GetCadenaOriginalNomina(XMLstring As XDocument) As String
-        Dim Path As String = Me.DirectorioDeTrabajo
         Dim XSLT As String = IO.Path.Combine(DirectorioDeTrabajo, "xslt\nomina11.xslt")
         Return GetCadenaOriginal(XMLstring, XSLT)
 
@@ -1592,10 +1591,7 @@ Public Class CFDx
     ''' GetTempFileName creates an empty file, and it is removed so the writer starts fresh.
     ''' </summary>
     Private Function SerializarDonataria(donataria As Donatarias) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -1737,10 +1733,7 @@ Public Class CFDx
 
     End Function
     Private Function SerializarNomina12(nomina As Nomina) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -1911,10 +1904,7 @@ Public Class CFDx
 
     End Function
     Private Function SerializarComplementoPago(pago As Pagos) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -1932,10 +1922,7 @@ Public Class CFDx
     End Function
 
     Private Function SerializarImpuestosLocales(_ImpLocal As ImpuestosLocales) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -2124,10 +2111,7 @@ Public Class CFDx
 
     Private Function SerializarServicioParcial(ServicioParcial As parcialesconstruccion) As String
 
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -2215,10 +2199,7 @@ Public Class CFDx
     End Function
 
     Private Function SerializarNotarios(notario As NotariosPublicos) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -2289,10 +2270,7 @@ Public Class CFDx
 
 
     Private Function SerializarIEDU(Escuela As instEducativas) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -2354,10 +2332,7 @@ Public Class CFDx
     End Sub
 
     Private Function SerializarPorTerceros(PorTerceros As PorCuentadeTerceros) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -2463,10 +2438,7 @@ Public Class CFDx
         Return oDoc.DocumentElement
     End Function
     Private Function SerializarDivisas(divisa As Divisas) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -2582,10 +2554,7 @@ Public Class CFDx
 
     End Function
     Private Function SerializarINE(ine As INE) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
@@ -2648,10 +2617,7 @@ Public Class CFDx
     End Function
 
     Private Function SerializarLeyenda(leyenda As LeyendasFiscales) As String
-        Dim Path As String = Environment.CurrentDirectory
-        Dim strFile As String
-        strFile = IO.Path.GetTempFileName
-        Dim fileDestino As String = strFile
+        Dim fileDestino As String = IO.Path.GetTempFileName
         If System.IO.File.Exists(fileDestino) Then
             System.IO.File.Delete(fileDestino)
         End If
