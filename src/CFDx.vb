@@ -1684,8 +1684,8 @@ Public Class CFDx
     Private Sub AgregaSchemaLocationNomina12(cfdi As String)
         Dim doc As XDocument = XDocument.Load(cfdi)
         Dim nodeSchema As XAttribute = doc.Root.Attributes.FirstOrDefault(Function(x) x.Name.LocalName.Equals("schemaLocation"))
-        Dim SchemaLocNotario As String = "http://www.sat.gob.mx/nomina12 http://www.sat.gob.mx/sitio_internet/cfd/nomina/nomina12.xsd"
-        nodeSchema.SetValue(nodeSchema.Value & " " & SchemaLocNotario)
+        Dim SchemaLocNomina As String = "http://www.sat.gob.mx/nomina12 http://www.sat.gob.mx/sitio_internet/cfd/nomina/nomina12.xsd"
+        nodeSchema.SetValue(nodeSchema.Value & " " & SchemaLocNomina)
         doc.Save(cfdi)
     End Sub
 
