@@ -848,8 +848,6 @@ Public Class CFDx
             ' The QR text carries re, rr, tt and id: issuer RFC, receiver RFC, total and UUID.
             Dim CbbString As String = "?re=" & RFCEmisor & "&rr=" & RFCReceptor & "&tt=" & Total & "&id=" & UUID
             CrearLogoCBB(CbbString, RutaCBB)
-
-            Resultado = Resultado
         Else
             Dim sb As New StringBuilder
             sb.Append(vbLf)
@@ -871,14 +869,13 @@ Public Class CFDx
     Public Shared Function CrearLogoCBB(Cadena As String, Ruta As String) As Boolean
         Try
             Dim qrCodeEncoder As New MessagingToolkit.QRCode.Codec.QRCodeEncoder()
-            Dim texto As String = Cadena
 
             Dim barcodeCode As Drawing.Bitmap
             ' Ajustes físicos visuales del código bidimensional
             qrCodeEncoder.QRCodeEncodeMode = MessagingToolkit.QRCode.Codec.QRCodeEncoder.ENCODE_MODE.BYTE
 
             ' Definiendo el tamaño de representación visual (*)
-            qrCodeEncoder.QRCodeScale = CInt(Int32.Parse("4"))
+            qrCodeEncoder.QRCodeScale = 4
 
             ' QRCodeErrorCorrect (L7%, M15%, Q25%, H30%)
             qrCodeEncoder.QRCodeErrorCorrect = MessagingToolkit.QRCode.Codec.QRCodeEncoder.ERROR_CORRECTION.M
@@ -886,7 +883,7 @@ Public Class CFDx
             ' Definiendo la versión del QR (Modelo 1, Modelo 2) // (*)
             qrCodeEncoder.QRCodeVersion = 7
 
-            barcodeCode = qrCodeEncoder.Encode(texto, System.Text.Encoding.UTF8())
+            barcodeCode = qrCodeEncoder.Encode(Cadena, System.Text.Encoding.UTF8())
 
             barcodeCode.Save(Ruta, System.Drawing.Imaging.ImageFormat.Png)
 
